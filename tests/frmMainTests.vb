@@ -6,24 +6,19 @@ Imports System.Reflection
 ''' </summary>
 Public Class frmMainTests
     ReadOnly IniPath As String = IO.Path.Combine(IO.Path.GetTempPath(), "LEDSign.ini")
+    ReadOnly SettingNames As String() = {"cmbLEDCnt", "cmbBright", "tboxScrlCnt", "tboxScrlSpeed", "tboxScrlDelay", "tboxScrlInterval", "cmbFont"}
 
     <Fact>
     Sub Start_ShowsTheDefaultsAndFindsTheControllerOnTheIniPort()
-        Using controller As New Controller("ttyStart")
-            Dim form = StartForm(controller.Port)
-            Try
-                Assert.Equal({"4", "8", "20", "1", "1", "1", "ＭＳ Ｐゴシック"},
-                             {"cmbLEDCnt", "cmbBright", "tboxScrlSpeed", "tboxScrlDelay", "tboxScrlInterval", "tboxScrlCnt", "cmbFont"}.Select(Function(name) ControlOf(form, name).Text))
-                Assert.True(DirectCast(ControlOf(form, "chbScroll"), CheckBox).Checked)
-                Assert.Equal(2, DirectCast(ControlOf(form, "rboxLEDMsg"), RichTextBox).Lines.Length)
-                Assert.Equal(controller.Port, ControlOf(form, "cmbCOM").Text)
-                Assert.Equal({"Who()"}, controller.Commands())
-                Assert.Contains("LEDコントローラが見つかりました。", ControlOf(form, "RichTextBox1").Text)
-                Assert.Equal({True, True, False}, {"btnDisplay1", "btnDisplay2", "btnStop"}.Select(Function(name) ControlOf(form, name).Enabled))
-            Finally
-                form.Close()
-            End Try
-        End Using
+        WithController("ttyStart", Sub(form, controller)
+            Assert.Equal({"4", "8", "1", "20", "1", "1", "ＭＳ Ｐゴシック"}, SettingNames.Select(Function(name) ControlOf(form, name).Text))
+            Assert.True(DirectCast(ControlOf(form, "chbScroll"), CheckBox).Checked)
+            Assert.Equal(2, DirectCast(ControlOf(form, "rboxLEDMsg"), RichTextBox).Lines.Length)
+            Assert.Equal(controller.Port, ControlOf(form, "cmbCOM").Text)
+            Assert.Equal({"Who()"}, controller.Commands())
+            Assert.Contains("LEDコントローラが見つかりました。", ControlOf(form, "RichTextBox1").Text)
+            Assert.Equal({True, True, False}, ButtonsEnabled(form))
+        End Sub)
     End Sub
 
     <Fact>
@@ -47,92 +42,78 @@ Public Class frmMainTests
 
     <Fact>
     Sub Display1_SendsTheFirstLineWithTheSettingsAndPreviewsIt()
-        Using controller As New Controller("ttyDisplay1")
-            Dim form = StartForm(controller.Port)
-            Try
-                ControlOf(form, "rboxLEDMsg").Text = "12" & vbLf & "a second line, far longer than the first one"
-                ControlOf(form, "cmbLEDCnt").Text = "6"
-                ControlOf(form, "cmbBright").Text = "12"
-                ControlOf(form, "tboxScrlSpeed").Text = "10"
-                ControlOf(form, "tboxScrlDelay").Text = "2"
-                ControlOf(form, "tboxScrlInterval").Text = "0.5"
-                ClickOn(form, "btnDisplay1")
+        WithController("ttyDisplay1", Sub(form, controller)
+            ControlOf(form, "rboxLEDMsg").Text = "12" & vbLf & "a second line, far longer than the first one"
+            ControlOf(form, "cmbLEDCnt").Text = "6"
+            ControlOf(form, "cmbBright").Text = "12"
+            ControlOf(form, "tboxScrlSpeed").Text = "10"
+            ControlOf(form, "tboxScrlDelay").Text = "2"
+            ControlOf(form, "tboxScrlInterval").Text = "0.5"
+            ClickOn(form, "btnDisplay1")
 
-                Dim commands = controller.Commands()
-                Dim picture = controller.Pictures().Single()
-                Assert.Equal({"Who()", "Clear()", "SetLEDCnt(06)", "SetBright(12)", "SetScroll(ON ,00100,00200,00050,-0001)"}, commands.Take(5))
-                Assert.Equal("Display()", commands.Last())
-                Assert.Equal(picture(0).Length \ 16, commands.Where(Function(c) c.StartsWith("SetLCode(")).Count)
-                Assert.InRange(picture(0).Length, 16, 32)
-                Assert.Contains(picture, Function(row) row.Contains("#"))
+            Dim commands = controller.Commands()
+            Dim picture = controller.Pictures().Single()
+            Assert.Equal({"Who()", "Clear()", "SetLEDCnt(06)", "SetBright(12)", "SetScroll(ON ,00100,00200,00050,-0001)"}, commands.Take(5))
+            Assert.Equal("Display()", commands.Last())
+            Assert.Equal(picture(0).Length \ 16, commands.Where(Function(c) c.StartsWith("SetLCode(")).Count)
+            Assert.InRange(picture(0).Length, 16, 32)
+            Assert.Contains(picture, Function(row) row.Contains("#"))
 
-                ' The preview strip shows the same picture, black on white.
-                Dim preview As New Bitmap(512, 16)
-                ControlOf(form, "PictureBox1").DrawToBitmap(preview, New Rectangle(0, 0, 512, 16))
-                For y = 0 To 15
-                    For x = 0 To picture(y).Length - 1
-                        Assert.Equal(picture(y)(x) = "#"c, preview.GetPixel(x, y).R = 0)
-                    Next
+            ' The preview strip shows the same picture, black on white.
+            Dim preview As New Bitmap(512, 16)
+            ControlOf(form, "PictureBox1").DrawToBitmap(preview, New Rectangle(0, 0, 512, 16))
+            For y = 0 To 15
+                For x = 0 To picture(y).Length - 1
+                    Assert.Equal(picture(y)(x) = "#"c, preview.GetPixel(x, y).R = 0)
                 Next
-                Assert.Equal({False, False, True}, {"btnDisplay1", "btnDisplay2", "btnStop"}.Select(Function(name) ControlOf(form, name).Enabled))
-            Finally
-                form.Close()
-            End Try
-        End Using
+            Next
+            Assert.Equal({False, False, True}, ButtonsEnabled(form))
+        End Sub)
     End Sub
 
     <Fact>
     Sub Display2_ShowsEachLineInTurnUntilStop()
-        Using controller As New Controller("ttyDisplay2")
-            Dim form = StartForm(controller.Port)
-            Try
-                ControlOf(form, "rboxLEDMsg").Text = "AB" & vbLf & vbLf & "CD"
-                ControlOf(form, "cmbLEDCnt").Text = "2"
-                ControlOf(form, "tboxScrlSpeed").Text = "1"
-                ControlOf(form, "tboxScrlDelay").Text = "0"
-                ControlOf(form, "tboxScrlInterval").Text = "0"
-                ControlOf(form, "tboxScrlCnt").Text = "2"
-                ' Stop is clicked once the third line has gone up, i.e. the first line again.
-                Dim started = Date.Now
-                Dim stopper As New Timer With {.Interval = 50}
-                AddHandler stopper.Tick, Sub()
-                                             If controller.Pictures().Count >= 3 OrElse (Date.Now - started).TotalSeconds > 60 Then
-                                                 stopper.Stop()
-                                                 ClickOn(form, "btnStop")
-                                             End If
-                                         End Sub
-                stopper.Start()
-                ClickOn(form, "btnDisplay2")
+        WithController("ttyDisplay2", Sub(form, controller)
+            ControlOf(form, "rboxLEDMsg").Text = "AB" & vbLf & vbLf & "CD"
+            ControlOf(form, "cmbLEDCnt").Text = "2"
+            ControlOf(form, "tboxScrlSpeed").Text = "1"
+            ControlOf(form, "tboxScrlDelay").Text = "0"
+            ControlOf(form, "tboxScrlInterval").Text = "0"
+            ControlOf(form, "tboxScrlCnt").Text = "2"
+            ' Stop is clicked once the third line has gone up, i.e. the first line again.
+            Dim started = Date.Now
+            Dim stopper As New Timer With {.Interval = 50}
+            AddHandler stopper.Tick, Sub()
+                                         If controller.Pictures().Count >= 3 OrElse (Date.Now - started).TotalSeconds > 60 Then
+                                             stopper.Stop()
+                                             ClickOn(form, "btnStop")
+                                         End If
+                                     End Sub
+            stopper.Start()
+            ClickOn(form, "btnDisplay2")
 
-                Dim commands = controller.Commands()
-                Dim pictures = controller.Pictures()
-                Assert.InRange(pictures.Count, 3, 4)
-                Assert.Equal(pictures(0), pictures(2))
-                Assert.NotEqual(pictures(0), pictures(1))
-                Assert.Contains("SetScroll(ON ,00010,00000,00000,00002)", commands)
-                ' Each scroll runs (32 + 2 x 16) steps of 1 ms twice; ReadStatus is asked until Idle.
-                Assert.InRange(commands.Where(Function(c) c = "ReadStatus()").Count, pictures.Count + 1, 1000)
-                Assert.Equal("Clear()", commands.Last())
-                Assert.Equal({True, True, False}, {"btnDisplay1", "btnDisplay2", "btnStop"}.Select(Function(name) ControlOf(form, name).Enabled))
-            Finally
-                form.Close()
-            End Try
-        End Using
+            Dim commands = controller.Commands()
+            Dim pictures = controller.Pictures()
+            Assert.InRange(pictures.Count, 3, 4)
+            Assert.Equal(pictures(0), pictures(2))
+            Assert.NotEqual(pictures(0), pictures(1))
+            Assert.Contains("SetScroll(ON ,00010,00000,00000,00002)", commands)
+            ' Each scroll runs (32 + 2 x 16) steps of 1 ms twice; ReadStatus is asked until Idle.
+            Assert.InRange(commands.Where(Function(c) c = "ReadStatus()").Count, pictures.Count + 1, 1000)
+            Assert.Equal("Clear()", commands.Last())
+            Assert.Equal({True, True, False}, ButtonsEnabled(form))
+        End Sub)
     End Sub
 
     <Fact>
     Sub Stop_AfterDisplay1ClearsTheSignAndEnablesTheButtons()
-        Using controller As New Controller("ttyStop")
-            Dim form = StartForm(controller.Port)
-            Try
-                ClickOn(form, "btnDisplay1")
-                ClickOn(form, "btnStop")
-                Assert.Equal({"Display()", "Clear()"}, controller.Commands().Skip(controller.Commands().Count - 2))
-                Assert.Equal({True, True, False}, {"btnDisplay1", "btnDisplay2", "btnStop"}.Select(Function(name) ControlOf(form, name).Enabled))
-            Finally
-                form.Close()
-            End Try
-        End Using
+        WithController("ttyStop", Sub(form, controller)
+            ClickOn(form, "btnDisplay1")
+            ClickOn(form, "btnStop")
+            Dim commands = controller.Commands()
+            Assert.Equal({"Display()", "Clear()"}, commands.Skip(commands.Count - 2))
+            Assert.Equal({True, True, False}, ButtonsEnabled(form))
+        End Sub)
     End Sub
 
     <Fact>
@@ -141,24 +122,19 @@ Public Class frmMainTests
         IO.File.WriteAllLines(ledFile, {"[LEDSign]", "(Ver 0.1)", "(COM番号)", "/dev/ttyNone", "(LED数)", "16",
             "(明るさ)", "2", "(スクロール)", "OFF", "(スクロール回数)", "3", "(スクロール速度)", "40", "(Delay)", "2",
             "(Interval)", "4", "(フォント)", "ＭＳ 明朝", "(表示メッセージ行数)", "2", "(表示メッセージ)", "first", "second"})
-        Dim form = StartForm("/dev/ttyNone")
-        Try
+        WithoutController(Sub(form)
             GiveFileName(form, ledFile)
             form.LoadFile()
-            Assert.Equal({"16", "2", "3", "40", "2", "4", "ＭＳ 明朝"},
-                         {"cmbLEDCnt", "cmbBright", "tboxScrlCnt", "tboxScrlSpeed", "tboxScrlDelay", "tboxScrlInterval", "cmbFont"}.Select(Function(name) ControlOf(form, name).Text))
+            Assert.Equal({"16", "2", "3", "40", "2", "4", "ＭＳ 明朝"}, SettingNames.Select(Function(name) ControlOf(form, name).Text))
             Assert.False(DirectCast(ControlOf(form, "chbScroll"), CheckBox).Checked)
             Assert.Equal({"first", "second"}, DirectCast(ControlOf(form, "rboxLEDMsg"), RichTextBox).Lines)
-        Finally
-            form.Close()
-        End Try
+        End Sub)
     End Sub
 
     <Fact>
     Sub Save_WritesTheSettingsAndTheMessageLines()
         Dim ledFile = IO.Path.Combine(IO.Path.GetTempPath(), "save.led")
-        Dim form = StartForm("/dev/ttyNone")
-        Try
+        WithoutController(Sub(form)
             ControlOf(form, "rboxLEDMsg").Text = "first" & vbLf & "second"
             ControlOf(form, "cmbLEDCnt").Text = "8"
             ControlOf(form, "tboxScrlDelay").Text = "3"
@@ -168,9 +144,7 @@ Public Class frmMainTests
             Assert.Equal({"[LEDSign]", "(Ver 0.1)", "(COM番号)", "/dev/ttyNone", "(LED数)", "8", "(明るさ)", "8",
                 "(スクロール)", "OFF", "(スクロール回数)", "1", "(スクロール速度)", "20", "(Delay)", "3", "(Interval)", "1",
                 "(フォント)", "ＭＳ Ｐゴシック", "(表示メッセージ行数)", "2", "(表示メッセージ)", "first", "second"}, IO.File.ReadAllLines(ledFile))
-        Finally
-            form.Close()
-        End Try
+        End Sub)
     End Sub
 
     <Fact>
@@ -183,42 +157,31 @@ Public Class frmMainTests
 
     <Fact>
     Sub Display_WithoutAMessageSaysSoAndSendsNothing()
-        Using controller As New Controller("ttyEmpty")
-            Dim form = StartForm(controller.Port)
-            Try
-                ControlOf(form, "rboxLEDMsg").Text = ""
-                ClickOn(form, "btnDisplay1")
-                ClickOn(form, "btnDisplay2")
-                Assert.Equal(2, ControlOf(form, "RichTextBox1").Text.Split(vbLf).Count(Function(line) line.StartsWith("表示メッセージがありません。")))
-                Assert.Equal({"Who()"}, controller.Commands())
-            Finally
-                form.Close()
-            End Try
-        End Using
+        WithController("ttyEmpty", Sub(form, controller)
+            ControlOf(form, "rboxLEDMsg").Text = ""
+            ClickOn(form, "btnDisplay1")
+            ClickOn(form, "btnDisplay2")
+            Assert.Equal(2, ControlOf(form, "RichTextBox1").Text.Split(vbLf).Count(Function(line) line.StartsWith("表示メッセージがありません。")))
+            Assert.Equal({"Who()"}, controller.Commands())
+        End Sub)
     End Sub
 
     <Fact>
     Sub Display_ShowsAReplyThatIsNotOK()
-        Using controller As New Controller("ttyRefuse")
-            Dim form = StartForm(controller.Port)
-            Try
-                ControlOf(form, "cmbLEDCnt").Text = "40"
-                ClickOn(form, "btnDisplay1")
-                Assert.Contains("SetLEDCnt(40)", controller.Commands())
-                Assert.Contains("NG:SetLEDCnt", ControlOf(form, "RichTextBox1").Text)
-                Assert.DoesNotContain("NG:SetBright", ControlOf(form, "RichTextBox1").Text)
-            Finally
-                form.Close()
-            End Try
-        End Using
+        WithController("ttyRefuse", Sub(form, controller)
+            ControlOf(form, "cmbLEDCnt").Text = "40"
+            ClickOn(form, "btnDisplay1")
+            Assert.Contains("SetLEDCnt(40)", controller.Commands())
+            Assert.Contains("NG:SetLEDCnt", ControlOf(form, "RichTextBox1").Text)
+            Assert.DoesNotContain("NG:SetBright", ControlOf(form, "RichTextBox1").Text)
+        End Sub)
     End Sub
 
     <Fact>
     Sub Open_RefusesAFileThatIsNotLEDSignOrCannotBeRead()
         Dim otherFile = IO.Path.Combine(IO.Path.GetTempPath(), "other.led")
         IO.File.WriteAllLines(otherFile, {"[Other]", "(LED数)", "16"})
-        Dim form = StartForm("/dev/ttyNone")
-        Try
+        WithoutController(Sub(form)
             GiveFileName(form, otherFile)
             form.LoadFile()
             Assert.Contains("LEDSignファイルではありません。", ControlOf(form, "RichTextBox1").Text)
@@ -226,28 +189,22 @@ Public Class frmMainTests
             GiveFileName(form, IO.Path.Combine(IO.Path.GetTempPath(), "missing.led"))
             form.LoadFile()
             Assert.Contains("ファイルを読み込めません。", ControlOf(form, "RichTextBox1").Text)
-        Finally
-            form.Close()
-        End Try
+        End Sub)
     End Sub
 
     <Fact>
     Sub Start_WithoutAControllerDisablesTheDisplayButtons()
+        WithoutController(Sub(form)
+            Assert.Contains("/dev/ttyNoneを開けません。", ControlOf(form, "RichTextBox1").Text)
+            Assert.Equal({False, False, False}, ButtonsEnabled(form))
+        End Sub)
         Using controller As New Controller("ttySilent")
             ' The port opens, but nothing reads it.
             Process.Start("kill", "-STOP " & controller.ProcessId).WaitForExit()
-            Dim silent = StartForm(controller.Port)
-            Dim missing = StartForm("/dev/ttyNone")
-            Try
-                Assert.Contains("LEDコントローラがありません。", ControlOf(silent, "RichTextBox1").Text)
-                Assert.Contains("/dev/ttyNoneを開けません。", ControlOf(missing, "RichTextBox1").Text)
-                For Each form In {silent, missing}
-                    Assert.Equal({False, False}, {"btnDisplay1", "btnDisplay2"}.Select(Function(name) ControlOf(form, name).Enabled))
-                Next
-            Finally
-                silent.Close()
-                missing.Close()
-            End Try
+            Dim form = StartForm(controller.Port)
+            Assert.Contains("LEDコントローラがありません。", ControlOf(form, "RichTextBox1").Text)
+            Assert.Equal({False, False, False}, ButtonsEnabled(form))
+            form.Close()
         End Using
     End Sub
 
@@ -261,8 +218,35 @@ Public Class frmMainTests
         Return form
     End Function
 
+    Private Sub WithController(ByVal portName As String, ByVal test As Action(Of frmMain, Controller))
+        Using controller As New Controller(portName)
+            Dim form = StartForm(controller.Port)
+            Try
+                test(form, controller)
+            Finally
+                form.Close()
+            End Try
+        End Using
+    End Sub
+
+    Private Sub WithoutController(ByVal test As Action(Of frmMain))
+        Dim form = StartForm("/dev/ttyNone")
+        Try
+            test(form)
+        Finally
+            form.Close()
+        End Try
+    End Sub
+
     Shared Function ControlOf(ByVal form As frmMain, ByVal name As String) As Control
         Return form.Controls(name)
+    End Function
+
+    ''' <summary>
+    ''' Whether 表示１, 表示２ and Stop are enabled.
+    ''' </summary>
+    Shared Function ButtonsEnabled(ByVal form As frmMain) As Boolean()
+        Return {"btnDisplay1", "btnDisplay2", "btnStop"}.Select(Function(name) ControlOf(form, name).Enabled).ToArray()
     End Function
 
     ''' <summary>
