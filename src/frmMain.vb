@@ -282,14 +282,21 @@ Public Class frmMain
             Next i
             CheckAns(port1)
 
-            ' The speed is sent times ten. For example, 20 becomes "00200".
-            Num = CInt(tboxScrlSpeed.Text) * 10 : ScrlSpeed = Num.ToString("D5")
-            ' Delay and interval are sent as counts of scroll steps rather than seconds. For
-            ' example, 1 s at speed 20 gives 1000 / 20 = 50, sent as "00050". A speed of 0, or
-            ' text that is empty or not numeric, makes these conversions throw, and nothing in
-            ' this handler catches it.
-            Num = CInt(Double.Parse(tboxScrlDelay.Text) * 1000 / CInt(tboxScrlSpeed.Text)) : Delay = Num.ToString("D5")
-            Num = CInt(Double.Parse(tboxScrlInterval.Text) * 1000 / CInt(tboxScrlSpeed.Text)) : Interval = Num.ToString("D5")
+            Try
+                ' The speed is sent times ten. For example, 20 becomes "00200".
+                Num = CInt(tboxScrlSpeed.Text) * 10 : ScrlSpeed = Num.ToString("D5")
+                ' Delay and interval are sent as counts of scroll steps rather than seconds. For
+                ' example, 1 s at speed 20 gives 1000 / 20 = 50, sent as "00050". A speed of 0, or
+                ' text that is empty or not numeric, makes these conversions throw. The Catch says so
+                ' and enables the display buttons again.
+                Num = CInt(Double.Parse(tboxScrlDelay.Text) * 1000 / CInt(tboxScrlSpeed.Text)) : Delay = Num.ToString("D5")
+                Num = CInt(Double.Parse(tboxScrlInterval.Text) * 1000 / CInt(tboxScrlSpeed.Text)) : Interval = Num.ToString("D5")
+            Catch ex As Exception
+                RichTextBox1.AppendText("スクロールの設定が正しくありません。" & vbCrLf)
+                btnDisplay1.Enabled = True
+                btnDisplay2.Enabled = True
+                Exit Sub
+            End Try
 
             If chbScroll.Checked = True Then
                 ' "ON " is padded with a space so the command has the same length as the "OFF"
@@ -372,10 +379,17 @@ Public Class frmMain
                     Next i
                     CheckAns(port1)
 
-                    Num = CInt(tboxScrlSpeed.Text) * 10 : ScrlSpeed = Num.ToString("D5")
-                    Num = CInt(Double.Parse(tboxScrlDelay.Text) * 1000 / CInt(tboxScrlSpeed.Text)) : Delay = Num.ToString("D5")
-                    Num = CInt(Double.Parse(tboxScrlInterval.Text) * 1000 / CInt(tboxScrlSpeed.Text)) : Interval = Num.ToString("D5")
-                    Num = CInt(tboxScrlCnt.Text) : Cnt = Num.ToString("D5")
+                    Try
+                        Num = CInt(tboxScrlSpeed.Text) * 10 : ScrlSpeed = Num.ToString("D5")
+                        Num = CInt(Double.Parse(tboxScrlDelay.Text) * 1000 / CInt(tboxScrlSpeed.Text)) : Delay = Num.ToString("D5")
+                        Num = CInt(Double.Parse(tboxScrlInterval.Text) * 1000 / CInt(tboxScrlSpeed.Text)) : Interval = Num.ToString("D5")
+                        Num = CInt(tboxScrlCnt.Text) : Cnt = Num.ToString("D5")
+                    Catch ex As Exception
+                        RichTextBox1.AppendText("スクロールの設定が正しくありません。" & vbCrLf)
+                        btnStop.Enabled = False
+                        DoDisplay2 = False
+                        GoTo DispEnd
+                    End Try
 
                     If chbScroll.Checked = True Then
                         str = "SetScroll(ON ," & ScrlSpeed & "," & Delay & "," & Interval & "," & Cnt & ")"

@@ -167,6 +167,23 @@ Public Class frmMainTests
     End Sub
 
     <Fact>
+    Sub Display_WithScrollSettingsThatAreNotNumbersSaysSoAndEnablesTheButtons()
+        WithController("ttyBadScroll", Sub(form, controller)
+            ControlOf(form, "tboxScrlDelay").Text = ""
+            ClickOn(form, "btnDisplay1")
+            Assert.Equal({True, True, False}, ButtonsEnabled(form))
+            ControlOf(form, "tboxScrlDelay").Text = "1"
+            ControlOf(form, "tboxScrlSpeed").Text = "0"
+            ClickOn(form, "btnDisplay2")
+            Assert.Equal({True, True, False}, ButtonsEnabled(form))
+            Assert.Equal(2, ControlOf(form, "RichTextBox1").Text.Split(vbLf).Count(Function(line) line.StartsWith("スクロールの設定が正しくありません。")))
+            Dim commands = controller.Commands()
+            Assert.DoesNotContain(commands, Function(c) c.StartsWith("SetScroll("))
+            Assert.Equal("Clear()", commands.Last())
+        End Sub)
+    End Sub
+
+    <Fact>
     Sub Display_ShowsAReplyThatIsNotOK()
         WithController("ttyRefuse", Sub(form, controller)
             ControlOf(form, "cmbLEDCnt").Text = "40"
