@@ -620,10 +620,11 @@ DispEnd:
     Private Sub menuOpen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuOpen.Click
         OpenFileDialog1.Filter = "ledファイル(*.led)|*.led"
         If OpenFileDialog1.ShowDialog = Windows.Forms.DialogResult.OK Then
-            ' If the dialog is cancelled, MyFileName keeps any earlier name and that file is
-            ' loaded again. Nothing loads only when no file was chosen before.
             MyFileName = OpenFileDialog1.FileName
             Me.Text = MyFileName
+        Else
+            ' If the dialog is cancelled, nothing is loaded and any edits stay.
+            Exit Sub
         End If
 
         If MyFileName <> "" Then
@@ -688,9 +689,11 @@ DispEnd:
     Private Sub menuSaveAs_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuSaveAs.Click
         SaveFileDialog1.Filter = "ledファイル(*.led)|*.led"
         If SaveFileDialog1.ShowDialog = Windows.Forms.DialogResult.OK Then
-            ' If the dialog is cancelled, the settings are saved to any earlier file name.
             MyFileName = SaveFileDialog1.FileName
             Me.Text = MyFileName
+        Else
+            ' If the dialog is cancelled, nothing is saved.
+            Exit Sub
         End If
 
         If MyFileName <> "" Then

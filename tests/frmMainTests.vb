@@ -128,6 +128,19 @@ Public Class frmMainTests
             Assert.Equal({"16", "2", "3", "40", "2", "4", "ＭＳ 明朝"}, SettingNames.Select(Function(name) ControlOf(form, name).Text))
             Assert.False(DirectCast(ControlOf(form, "chbScroll"), CheckBox).Checked)
             Assert.Equal({"first", "second"}, DirectCast(ControlOf(form, "rboxLEDMsg"), RichTextBox).Lines)
+
+            ' Cancelling a second 開く keeps the edits.
+            ControlOf(form, "rboxLEDMsg").Text = "edited"
+            Dim canceller As New Timer With {.Interval = 200}
+            AddHandler canceller.Tick, Sub()
+                                           For Each dialog In Application.OpenForms.OfType(Of Form)().Where(Function(f) f IsNot form).ToList()
+                                               canceller.Stop()
+                                               dialog.Close()
+                                           Next
+                                       End Sub
+            canceller.Start()
+            ClickOn(form, "menuOpen")
+            Assert.Equal("edited", ControlOf(form, "rboxLEDMsg").Text)
         End Sub)
     End Sub
 
