@@ -176,7 +176,7 @@ Public Class frmMain
     Private Sub GetLCode(ByVal line As Integer, ByRef LCode As ArrayList)
         Dim g As Graphics
         Dim f As Font
-        Dim x, y, i, j, k As Integer
+        Dim x, i, j, k As Integer
         Dim sum(16) As Integer
         Dim a As Color
         Dim str As String
